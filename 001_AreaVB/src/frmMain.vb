@@ -158,7 +158,69 @@ Partial Public Class frmMain
             serializer.Serialize(stream, pointList)
             stream.Close()
             stream = Nothing
-            Me.Text = "AreaCS - " & CurFileName
+            Me.Text = "AreaVB - " & CurFileName
         End If
     End Sub 'mnuFileSaveAs_Click
+    ' Left clicks add vertices; a right click closes the shape and counts it on its own thread.
+    Private Sub pictBox_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        Dim pt As New Point(e.X, e.Y)
+        If e.Button = MouseButtons.Left Then
+            If MouseStatus = 0 Then
+                CurrentArea = New Area(e.X, e.Y)
+                theAreas.Add(CurrentArea)
+                MouseStatus = 1
+                AreaForm.DispAreas()
+            Else
+                CurrentArea.AddPoint(e.X, e.Y)
+                Dim g As Graphics
+                g = pictBox.CreateGraphics
+                g.DrawLine(New Pen(Color.Black), StartPoint, pt)
+            End If
+            StartPoint = pt
+            RubberPoint = pt
+        ElseIf e.Button = MouseButtons.Right And MouseStatus <> 0 Then
+            MouseStatus = 0
+            pictBox.Refresh()
+            statBar.Text = "計算開始"
+            Dim t As New System.Threading.Thread(AddressOf CurrentArea.CalcArea)
+            t.Start()
+        End If
+    End Sub
+    ' Load shapes saved by Save As and count each on its own thread.
+    Private Sub mnuFileOpen_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        openFileDlg.Filter = FileFilter
+        openFileDlg.DefaultExt = DefaultExtion
+
+        If openFileDlg.ShowDialog(Me) = DialogResult.OK Then
+            InitDraw()
+            CurFileName = openFileDlg.FileName
+            Dim stream As FileStream
+            stream = File.Open(CurFileName, FileMode.Open)
+
+            Dim serializer As BinaryFormatter
+            serializer = New BinaryFormatter
+            Dim pointList As ArrayList
+            pointList = serializer.Deserialize(stream)
+            stream.Close()
+            stream = Nothing
+            Me.Text = "AreaVB - " & CurFileName
+
+            Dim enumerator As IEnumerator
+            enumerator = pointList.GetEnumerator
+            Do While enumerator.MoveNext
+                CurrentArea = New Area
+                For Each pt As Point In enumerator.Current
+                    CurrentArea.AddPoint(pt.X, pt.Y)
+                Next
+                theAreas.Add(CurrentArea)
+                statBar.Text = "計算開始"
+                Dim t As New System.Threading.Thread(AddressOf CurrentArea.CalcArea)
+                t.Start()
+            Loop
+            pictBox.Refresh()
+            ' Quick counts finish within 100 ms per shape before the list is shown.
+            System.Threading.Thread.Sleep(100 * theAreas.Count)
+            AreaForm.DispAreas()
+        End If
+    End Sub 'mnuFileOpen_Click
 End Class

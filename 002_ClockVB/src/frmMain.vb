@@ -156,6 +156,15 @@ Public Class frmMain
 
     End Sub
 
+    Private Sub mnuTimeThread_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+        '	10秒タイマーを別スレッドで起動
+        counter = New Counter
+        threadobj = New System.Threading.Thread(AddressOf counter.Count)
+        threadobj.Start()
+
+    End Sub
+
     Private Sub mnuTimeForm_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuTimeForm.Click
 
         '	ストップ・ウオッチ・フォームを起動

@@ -219,6 +219,35 @@ namespace AreaCS
 			g.DrawLine(pen2, StartPoint, RubberPoint);
 		}
 
+		// 左クリックで頂点を追加し、右クリックで図形を閉じて別スレッドで面積を計算する
+		private void pictBox_MouseDown(object sender, System.Windows.Forms.MouseEventArgs e)
+		{
+			Point p1 = new Point(e.X, e.Y);
+			if ( e.Button == MouseButtons.Left ){
+				if ( MouseStatus == 0 ){
+					CurrentArea = new Area(e.X, e.Y);
+					CurrentArea.CalcComplete += new EventHandler(CurrentArea_CalcComplete);
+					theAreas.Add(CurrentArea);
+					MouseStatus = 1;
+					AreaForm.DispAreas();
+				}
+				else {
+					CurrentArea.AddPoint(e.X, e.Y);
+					Graphics g = pictBox.CreateGraphics();
+					g.DrawLine(new Pen(Color.Black), StartPoint, p1);
+				}
+				StartPoint = p1;
+				RubberPoint = p1;
+			}
+			else if ( e.Button == MouseButtons.Right && MouseStatus != 0 ){
+				MouseStatus = 0;
+				pictBox.Refresh();
+				statBar.Text = "計算開始";
+				Thread t = new Thread( new ThreadStart (CurrentArea.CalcArea));
+				t.Start();
+			}
+		}
+
 		private void frmMain_Activated(object sender, System.EventArgs e)
 		{
 			// Once the side window has been closed it is disposed and is not recreated, so it
@@ -291,6 +320,7 @@ namespace AreaCS
 				int i = 0;
 				while(itor.MoveNext()){
 					CurrentArea = new Area();
+					CurrentArea.CalcComplete += new EventHandler(CurrentArea_CalcComplete);
 					ArrayList bList = (ArrayList)itor.Current;
 					IEnumerator inror = bList.GetEnumerator();
 					Point p;
