@@ -134,7 +134,7 @@ namespace AreasCS{
 			}
 			// The area is a count of integer grid points that IsInside accepts, so a 10x10 square
 			// from (0,0) to (10,10) gives 91: the 9x9 points strictly inside, plus (1,10) to
-			// (10,10) on the top row, where only the left edge is crossed.
+			// (10,10) on the row y=10, where only the left edge is crossed.
 			theArea = 0;
 			for ( int i=x1;i<=x2;i++)
 				for (int j=y1; j<=y2; j++ )
