@@ -177,13 +177,12 @@ End Class
             Else
                 yend = pt(j + 1).Y
             End If
-            ' Tested before the endpoints are reordered, so a vertex on row yc is counted only by
-            ' the edge that starts there, not also by the edge ending there.
-            If yc = yend Then
-                Continue For
-            End If
             'IF        v-----------------------< ΔＰＡＢ
             If yend = ystart Then
+                ' A point lying on a horizontal edge is on the boundary.
+                If yc = ystart And Math.Min(xstart, xend) <= xc And xc <= Math.Max(xstart, xend) Then
+                    Return False
+                End If
                 Continue For
             End If
 
@@ -192,6 +191,11 @@ End Class
             If ystart > yend Then
                 swap(xstart, xend)
                 swap(ystart, yend)
+            End If
+            ' Tested after the endpoints are reordered, so a vertex on row yc that the outline
+            ' passes through counts once, and a top or bottom vertex twice or not at all.
+            If yc = yend Then
+                Continue For
             End If
             '          v--------v--------------< ΔＰＡＢ（入ったり出たり、この辺の場合があることを考慮好きる）
             '          Ｐ        Ｂ   Ａ---------<

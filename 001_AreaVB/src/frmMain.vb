@@ -74,6 +74,7 @@ Partial Public Class frmMain
             theArea = enumerator.Current
             Dim pen As New Pen(Color.Black) ' 色は適当に
             theArea.Draw(e.Graphics, pen)
+            pen.Dispose()
         Loop
     End Sub
     ''' <summary>
@@ -98,6 +99,9 @@ Partial Public Class frmMain
         RubberPoint = newRubberPoint
         Dim rubberPen As New Pen(Color.White, 1)
         g.DrawLine(rubberPen, StartPoint, RubberPoint)
+        rubberPen.Dispose()
+        backPen.Dispose()
+        g.Dispose()
     End Sub
     Private Sub AreaVB_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
         If AreaForm.IsDisposed Then
@@ -174,7 +178,10 @@ Partial Public Class frmMain
                 CurrentArea.AddPoint(e.X, e.Y)
                 Dim g As Graphics
                 g = pictBox.CreateGraphics
-                g.DrawLine(New Pen(Color.Black), StartPoint, pt)
+                Dim pen As New Pen(Color.Black)
+                g.DrawLine(pen, StartPoint, pt)
+                pen.Dispose()
+                g.Dispose()
             End If
             StartPoint = pt
             RubberPoint = pt
@@ -200,7 +207,14 @@ Partial Public Class frmMain
             Dim serializer As BinaryFormatter
             serializer = New BinaryFormatter
             Dim pointList As ArrayList
-            pointList = serializer.Deserialize(stream)
+            Try
+                pointList = serializer.Deserialize(stream)
+            Catch ex As Exception
+                ' A damaged or foreign file is reported, and its stream closed.
+                stream.Close()
+                MessageBox.Show("ファイルを読み込めません: " & ex.Message)
+                Exit Sub
+            End Try
             stream.Close()
             stream = Nothing
             Me.Text = "AreaVB - " & CurFileName

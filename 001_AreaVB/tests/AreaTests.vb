@@ -52,10 +52,9 @@ Public Class AreaTests
         Return frm
     End Function
 
-    ' Triangle (20,20),(30,20),(20,30): rows 21..29 hold 8+7+...+0 = 36 points, and the row
-    ' y=30, crossed only by the left edge, adds x=21..30. The square holds 9x9 and the same
-    ' kind of last row of 10.
-    Shared ReadOnly Counted() As String = {"1番目の図形の面積=46", "2番目の図形の面積=91"}
+    ' Triangle (20,20),(30,20),(20,30): rows 21..29 hold 8+7+...+0 = 36 points; the square
+    ' holds 9x9. Points on the edges, the top and bottom rows included, are not counted.
+    Shared ReadOnly Counted() As String = {"1番目の図形の面積=36", "2番目の図形の面積=81"}
 
     Shared Sub DrawTwo(ByVal frm As frmMain)
         Mouse(frm, MouseButtons.Left, 20, 20)
@@ -109,7 +108,7 @@ Public Class AreaTests
         Dialog(frm.mnuFileOpen, Nothing)
         Assert.Equal("AreaVB", frm.Text)
         Assert.Single(frm.theAreas)
-        Assert.Equal(New String() {"1番目の図形の面積=46"}, Rows(frm))
+        Assert.Equal(New String() {"1番目の図形の面積=36"}, Rows(frm))
         frm.Close()
     End Sub
 
@@ -128,5 +127,18 @@ Public Class AreaTests
         triangle.AddPoint(0, 4)
         Assert.True(triangle.IsInside(7, 3))
         Assert.False(triangle.IsInside(2, 1))
+    End Sub
+
+    ' Row 5 passes through two vertices, each crossed once; beside the top vertex both edges
+    ' cross the row and beside the bottom one neither does, so those points stay outside.
+    <Fact>
+    Public Sub VerticesOnTheRowAreCountedByTheirKind()
+        Dim diamond As New Area(5, 0)
+        diamond.AddPoint(10, 5)
+        diamond.AddPoint(5, 10)
+        diamond.AddPoint(0, 5)
+        Assert.True(diamond.IsInside(5, 5))
+        Assert.False(diamond.IsInside(7, 0))
+        Assert.False(diamond.IsInside(7, 10))
     End Sub
 End Class

@@ -135,6 +135,9 @@ Public Class frmMain
 
         '	秒針の終点からの直線を描く
         g.DrawLine(penLine, CenterX, CenterY, x5, y5)
+        penLine.Dispose()
+        penHour.Dispose()
+        penMinute.Dispose()
 
     End Sub
 

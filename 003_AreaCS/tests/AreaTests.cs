@@ -5,7 +5,6 @@ using System.Drawing;
 using System.IO;
 using System.Linq;
 using System.Reflection;
-using System.Runtime.Serialization;
 using System.Runtime.Serialization.Formatters.Binary;
 using System.Threading;
 using System.Windows.Forms;
@@ -98,10 +97,9 @@ public class AreaTests
 		return ((StatusBar)Field(frm, "statBar")).Text;
 	}
 
-	// Triangle (20,20),(30,20),(20,30): rows 21..29 hold 8+7+...+0 = 36 points, and the row
-	// y=30, crossed only by the left edge, adds x=21..30. The square holds 9x9 and the same
-	// kind of last row of 10.
-	static readonly string[] Counted = { "1番目の図形の面積=46", "2番目の図形の面積=91" };
+	// Triangle (20,20),(30,20),(20,30): rows 21..29 hold 8+7+...+0 = 36 points; the square
+	// holds 9x9. Points on the edges, the top and bottom rows included, are not counted.
+	static readonly string[] Counted = { "1番目の図形の面積=36", "2番目の図形の面積=81" };
 
 	static void DrawTwo(frmMain frm)
 	{
@@ -161,11 +159,25 @@ public class AreaTests
 		Assert.False(File.Exists(file));
 		Assert.Equal("AreaCS", frm.Text);
 		Assert.Single(frm.theAreas);
-		Assert.Equal(new[] { "1番目の図形の面積=46" }, Rows(frm));
+		Assert.Equal(new[] { "1番目の図形の面積=36" }, Rows(frm));
 		using (var strm = File.Create(file))
 			new BinaryFormatter().Serialize(strm, new ArrayList { new ArrayList { new Rectangle(1, 2, 3, 4) } });
-		Assert.Throws<SerializationException>(() => Dialog(frm, "mnuFileOpen", file));
+		string shown = null;
+		var timer = new System.Windows.Forms.Timer { Interval = 100 };
+		timer.Tick += (s, e) =>
+		{
+			Form box = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == "MessageBoxForm");
+			if (box == null)
+				return;
+			timer.Stop();
+			shown = (string)Field(box, "msgbox_text");
+			box.Close();
+		};
+		timer.Start();
+		Dialog(frm, "mnuFileOpen", file);
+		Assert.StartsWith("ファイルを読み込めません: ", shown);
 		Assert.Empty(frm.theAreas);
+		Assert.Equal("AreaCS", frm.Text);
 		frm.Close();
 	}
 
@@ -193,6 +205,8 @@ public class AreaTests
 		Assert.True(IsInside(diamond, 4, 2));
 		Assert.False(IsInside(diamond, 20, 5));
 		Assert.False(IsInside(diamond, 7, 2));  // on the edge (5,0)-(10,5)
+		Assert.False(IsInside(diamond, 7, 0));  // beside the top vertex, which both edges cross
+		Assert.False(IsInside(diamond, 7, 10)); // beside the bottom vertex, which neither edge crosses
 	}
 
 	[Fact]
@@ -210,11 +224,16 @@ public class AreaTests
 		square.AddPoint(10, 0);
 		square.AddPoint(10, 10);
 		square.AddPoint(0, 10);
+		// A deserialized copy is counted the same way.
+		var stream = new MemoryStream();
+		new BinaryFormatter().Serialize(stream, square);
+		stream.Position = 0;
+		square = (Area)new BinaryFormatter().Deserialize(stream);
 		int count = -1;
 		bool done = false;
 		square.CalcComplete += (s, e) => { count = ((CalculatedEventArgs)e).PolyArea; done = ((Area)s).IsDone(); };
 		square.CalcArea();
-		Assert.Equal(91, count);
+		Assert.Equal(81, count);
 		Assert.True(done);
 	}
 }

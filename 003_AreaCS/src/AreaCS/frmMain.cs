@@ -201,6 +201,7 @@ namespace AreaCS
 				theArea = (Area)itor.Current;
 				pen = new Pen(Color.Black );
 				theArea.Draw(e.Graphics, pen);
+				pen.Dispose();
 			}
 		}
 
@@ -217,6 +218,9 @@ namespace AreaCS
 			RubberPoint = p1;
 			Pen pen2 = new Pen(Color.White, 1);
 			g.DrawLine(pen2, StartPoint, RubberPoint);
+			pen2.Dispose();
+			pen.Dispose();
+			g.Dispose();
 		}
 
 		// 左クリックで頂点を追加し、右クリックで図形を閉じて別スレッドで面積を計算する
@@ -234,7 +238,10 @@ namespace AreaCS
 				else {
 					CurrentArea.AddPoint(e.X, e.Y);
 					Graphics g = pictBox.CreateGraphics();
-					g.DrawLine(new Pen(Color.Black), StartPoint, p1);
+					Pen pen = new Pen(Color.Black);
+					g.DrawLine(pen, StartPoint, p1);
+					pen.Dispose();
+					g.Dispose();
 				}
 				StartPoint = p1;
 				RubberPoint = p1;
@@ -305,13 +312,19 @@ namespace AreaCS
 				InitDraw();
                 ArrayList aList = new ArrayList();
 				CurFileName = openFileDlg.FileName;
-				// The stream is only closed on the normal path; an exception in Deserialize or the
-				// cast leaves it open.
 				FileStream strm = File.Open(CurFileName, FileMode.Open );
 				BinaryFormatter bf = new BinaryFormatter();
 				bf.Binder = new AreaFileBinder();
-				Object obj = bf.Deserialize(strm);
-				aList = (ArrayList)obj;
+				try {
+					Object obj = bf.Deserialize(strm);
+					aList = (ArrayList)obj;
+				}
+				catch (Exception ex) {
+					// A damaged or foreign file is reported, and its stream closed.
+					strm.Close();
+					MessageBox.Show("ファイルを読み込めません: " + ex.Message);
+					return;
+				}
 				strm.Close();
 				strm = null;
 				AreaForm.ListClear();

@@ -1,6 +1,7 @@
 using System;
 using System.Collections;
 using System.Drawing;
+using System.Runtime.Serialization;
 
 
 //////////////////
@@ -43,6 +44,12 @@ namespace AreasCS{
 		public Area(){
 			XYList = new ArrayList();
 			theArea = 0;
+			onCalcComplete = new EventHandler(OnCalcComplete);
+		}
+
+		// onCalcComplete is not serialized, so a deserialized Area needs it made again.
+		[OnDeserialized]
+		private void OnDeserialized(StreamingContext context){
 			onCalcComplete = new EventHandler(OnCalcComplete);
 		}
 
@@ -133,8 +140,8 @@ namespace AreasCS{
 					y1 = item.Y;
 			}
 			// The area is a count of integer grid points that IsInside accepts, so a 10x10 square
-			// from (0,0) to (10,10) gives 91: the 9x9 points strictly inside, plus (1,10) to
-			// (10,10) on the row y=10, where only the left edge is crossed.
+			// from (0,0) to (10,10) gives 81: the 9x9 points strictly inside, since edge points
+			// are rejected.
 			theArea = 0;
 			for ( int i=x1;i<=x2;i++)
 				for (int j=y1; j<=y2; j++ )
@@ -183,13 +190,11 @@ namespace AreasCS{
 				else
 					y2 = pnt[i + 1].Y; 
 
-				// A crossing at the edge's end vertex is skipped so a vertex shared by two edges
-				// is counted once, through the edge where it is the start.
-				if (yc == y2){
-					continue; 
-				}
-				// Horizontal edges never cross a horizontal ray and would divide by zero below.
+				// Horizontal edges never cross a horizontal ray and would divide by zero below; a
+				// point lying on one is on the boundary and counts as outside.
 				if (y2 == y1){
+					if (yc == y1 && Math.Min(x1, x2) <= xc && xc <= Math.Max(x1, x2))
+						return false;
 					continue; 
 				}
                
@@ -197,6 +202,12 @@ namespace AreasCS{
 					swap(ref x1, ref x2); 
 					swap(ref y1, ref y2); 
 				} 
+
+				// A crossing at the edge's lower end (larger y) is skipped, so a vertex the outline
+				// passes through counts once, and a top or bottom vertex twice or not at all.
+				if (yc == y2){
+					continue; 
+				}
 
 				if (yc<y1 || y2 < yc) {
 					continue; 

@@ -241,6 +241,9 @@ namespace ClockCS
 			int sx2 = (int)(cp.X + r * 0.85 * Math.Sin(radSecond));
 			int sy2 = (int)(cp.Y - r * 0.85 * Math.Cos(radSecond));
 			g.DrawLine(penW, cp.X, cp.Y, sx2, sy2);
+			penW.Dispose();
+			penM.Dispose();
+			penL.Dispose();
 
 		}
 
