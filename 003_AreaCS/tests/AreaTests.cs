@@ -53,16 +53,26 @@ public class AreaTests
 		Pump(() => Rows(frm).Length == n && !Rows(frm)[n - 1].EndsWith("計算中"));
 	}
 
-	// Answers the next file dialog from inside its modal loop: the file name, or Cancel for null.
-	static void Answer(string file)
+	// Acts once on the last open form that matches, from inside whatever modal loop is running.
+	static void OnForm(Func<Form, bool> match, Action<Form> act)
 	{
 		var timer = new System.Windows.Forms.Timer { Interval = 100 };
 		timer.Tick += (s, e) =>
 		{
-			Form dlg = Application.OpenForms.Cast<Form>().LastOrDefault(f => !(f is frmMain || f is frmArea));
-			if (dlg == null)
+			Form form = Application.OpenForms.Cast<Form>().LastOrDefault(match);
+			if (form == null)
 				return;
 			timer.Stop();
+			act(form);
+		};
+		timer.Start();
+	}
+
+	// Answers the next file dialog: the file name, or Cancel for null.
+	static void Answer(string file)
+	{
+		OnForm(f => !(f is frmMain || f is frmArea), dlg =>
+		{
 			if (file == null)
 				dlg.CancelButton.PerformClick();
 			else
@@ -70,8 +80,7 @@ public class AreaTests
 				dlg.ActiveControl.Text = file;
 				dlg.AcceptButton.PerformClick();
 			}
-		};
-		timer.Start();
+		});
 	}
 
 	static void Click(frmMain frm, string item)
@@ -163,17 +172,11 @@ public class AreaTests
 		using (var strm = File.Create(file))
 			new BinaryFormatter().Serialize(strm, new ArrayList { new ArrayList { new Rectangle(1, 2, 3, 4) } });
 		string shown = null;
-		var timer = new System.Windows.Forms.Timer { Interval = 100 };
-		timer.Tick += (s, e) =>
+		OnForm(f => f.GetType().Name == "MessageBoxForm", box =>
 		{
-			Form box = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == "MessageBoxForm");
-			if (box == null)
-				return;
-			timer.Stop();
 			shown = (string)Field(box, "msgbox_text");
 			box.Close();
-		};
-		timer.Start();
+		});
 		Dialog(frm, "mnuFileOpen", file);
 		Assert.StartsWith("ファイルを読み込めません: ", shown);
 		Assert.Empty(frm.theAreas);
