@@ -47,12 +47,12 @@ Public Class frmMain
         End If
 
         Dim penLine As Pen
-        Dim penHour As Pen
         Dim penMinute As Pen
+        Dim penHour As Pen
 
         penLine = New Pen(Color.Black, 1.0F)
-        penHour = New Pen(Color.Black, 2.0F)
-        penMinute = New Pen(Color.Black, 3.0F)
+        penMinute = New Pen(Color.Black, 2.0F)
+        penHour = New Pen(Color.Black, 3.0F)
 
         Dim Nocm As String
         Dim X1 As Integer
@@ -71,7 +71,7 @@ Public Class frmMain
             Y2 = CInt(CenterY - R * Math.Cos(2 * Math.PI * i / 12))
             ' Marks 0, 3, 6 and 9 use the 3-pixel pen.
             If i Mod 3 = 0 Then
-                g.DrawLine(penMinute, X1, Y1, x2, Y2)
+                g.DrawLine(penHour, X1, Y1, x2, Y2)
             Else
                 g.DrawLine(penLine, X1, Y1, x2, Y2)
             End If
@@ -103,41 +103,41 @@ Public Class frmMain
         Dim Hour As Integer = CInt(curTime.Hour)
 
         '	時針の角度を計算
-        Dim Ra As Double = 2 * Math.PI * (Hour + Minute / 60) / 12
+        Dim radHour As Double = 2 * Math.PI * (Hour + Minute / 60) / 12
 
         '	時針の始点の座標を計算
-        Dim x3 As Integer = CInt(Int(CenterX + R * 0.5 * Math.Sin(Ra)))
+        Dim x3 As Integer = CInt(Int(CenterX + R * 0.5 * Math.Sin(radHour)))
         ' Minutes move the hour hand between hours; 15:30 gives 15.5/12 of a turn, which wraps to
         ' 105 degrees. This hand is half of R with the 3-pixel pen.
-        Dim y3 As Integer = CInt(Int(CenterY - R * 0.5 * Math.Cos(Ra)))
+        Dim y3 As Integer = CInt(Int(CenterY - R * 0.5 * Math.Cos(radHour)))
 
         '	時針の終点からの直線を描く
-        g.DrawLine(penMinute, CenterX, CenterY, x3, y3)
+        g.DrawLine(penHour, CenterX, CenterY, x3, y3)
 
         '	分針の角度を計算
-        Dim Rb As Double = 2 * Math.PI * (Minute + Second / 60) / 60
+        Dim radMin As Double = 2 * Math.PI * (Minute + Second / 60) / 60
 
         '	分針の始点の座標を計算
-        Dim x4 As Integer = CInt(Int(CenterX + R * 0.7 * Math.Sin(Rb)))
+        Dim x4 As Integer = CInt(Int(CenterX + R * 0.7 * Math.Sin(radMin)))
         ' The minute hand reaches 70% of R with the 2-pixel pen.
-        Dim y4 As Integer = CInt(Int(CenterY - R * 0.7 * Math.Cos(Rb)))
+        Dim y4 As Integer = CInt(Int(CenterY - R * 0.7 * Math.Cos(radMin)))
 
         '	分針の終点からの直線を描く
-        g.DrawLine(penHour, CenterX, CenterY, x4, y4)
+        g.DrawLine(penMinute, CenterX, CenterY, x4, y4)
 
         '	秒針の角度を計算
-        Dim Rc As Double = 2 * Math.PI * Second / 60
+        Dim radSecond As Double = 2 * Math.PI * Second / 60
 
         '	秒針の始点の座標を計算
-        Dim x5 As Integer = CInt(Int(CenterX + R * 0.85 * Math.Sin(Rc)))
+        Dim x5 As Integer = CInt(Int(CenterX + R * 0.85 * Math.Sin(radSecond)))
         ' The second hand reaches 85% of R and jumps in whole seconds.
-        Dim y5 As Integer = CInt(Int(CenterY - R * 0.85 * Math.Cos(Rc)))
+        Dim y5 As Integer = CInt(Int(CenterY - R * 0.85 * Math.Cos(radSecond)))
 
         '	秒針の終点からの直線を描く
         g.DrawLine(penLine, CenterX, CenterY, x5, y5)
         penLine.Dispose()
-        penHour.Dispose()
         penMinute.Dispose()
+        penHour.Dispose()
 
     End Sub
 

@@ -226,9 +226,9 @@ namespace ClockCS
 			int s = t.Second;
 
 			// 時針・分針・秒針
-			double radSec = Math.PI * 2 * ((double)h + (double)m / 60) / 12;
-			int	hx = (int)(cp.X + r * 0.5 * Math.Sin(radSec));
-			int	hy = (int)(cp.Y - r * 0.5 * Math.Cos(radSec));
+			double radHour = Math.PI * 2 * ((double)h + (double)m / 60) / 12;
+			int	hx = (int)(cp.X + r * 0.5 * Math.Sin(radHour));
+			int	hy = (int)(cp.Y - r * 0.5 * Math.Cos(radHour));
 			g.DrawLine(penL, cp.X, cp.Y, hx, hy);
 			
 			double radMin = Math.PI * 2 * ((double)m + (double)s / 60) / 60;
