@@ -33,9 +33,6 @@ Public Class frmMain
         '	描画対象となるグラフィックス・オブジェクトを置く
         Dim g As Graphics = e.Graphics
 
-        Dim Height As Integer = pictBox.Height
-        Dim Width As Integer = pictBox.Width
-
         Dim CenterX As Integer = CInt(pictBox.Width / 2)
         Dim CenterY As Integer = CInt(pictBox.Height / 2)
 
@@ -54,7 +51,6 @@ Public Class frmMain
         penMinute = New Pen(Color.Black, 2.0F)
         penHour = New Pen(Color.Black, 3.0F)
 
-        Dim Nocm As String
         Dim X1 As Integer
         Dim Y1 As Integer
         Dim x2 As Integer
@@ -62,7 +58,6 @@ Public Class frmMain
 
         For i As Integer = 0 To 11
 
-            Nocm = i.ToString()
             ' Ticks span 95% to 100% of R; angle 0 is twelve o'clock, turning clockwise because Y
             ' is subtracted.
             X1 = CInt(CenterX + R * 0.95 * Math.Sin(2 * Math.PI * i / 12))
@@ -94,13 +89,13 @@ Public Class frmMain
         End If
 
         '	秒の取得
-        Dim Second As Integer = CInt(curTime.Second)
+        Dim Second As Integer = curTime.Second
 
         '	分の取得
-        Dim Minute As Integer = CInt(curTime.Minute)
+        Dim Minute As Integer = curTime.Minute
 
         '	時の取得
-        Dim Hour As Integer = CInt(curTime.Hour)
+        Dim Hour As Integer = curTime.Hour
 
         '	時針の角度を計算
         Dim radHour As Double = 2 * Math.PI * (Hour + Minute / 60) / 12

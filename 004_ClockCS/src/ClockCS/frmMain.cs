@@ -166,8 +166,6 @@ namespace ClockCS
 		private void pictBox_Paint(object sender, System.Windows.Forms.PaintEventArgs e)
 		{
 			Graphics	g = e.Graphics;
-			int	hr = pictBox.Height;
-			int	wr = pictBox.Width;
 
 			Point cp = new Point();		// 界中心点
 			double r;		// 半径
@@ -188,8 +186,6 @@ namespace ClockCS
 			// 大きな目盛り
 			for (int i=0; i<12; i++) 
 			{
-				string	label = i.ToString();
-				
 				// Marks run from 95% of r out to r. Angle 0 is twelve o'clock, and y subtracts the
 				// cosine because screen y grows downward.
 				int	sx = (int)(cp.X + r * 0.95 * Math.Sin(Math.PI * 2 * i / 12));
@@ -226,12 +222,12 @@ namespace ClockCS
 			int s = t.Second;
 
 			// 時針・分針・秒針
-			double radHour = Math.PI * 2 * ((double)h + (double)m / 60) / 12;
+			double radHour = Math.PI * 2 * (h + (double)m / 60) / 12;
 			int	hx = (int)(cp.X + r * 0.5 * Math.Sin(radHour));
 			int	hy = (int)(cp.Y - r * 0.5 * Math.Cos(radHour));
 			g.DrawLine(penL, cp.X, cp.Y, hx, hy);
 			
-			double radMin = Math.PI * 2 * ((double)m + (double)s / 60) / 60;
+			double radMin = Math.PI * 2 * (m + (double)s / 60) / 60;
 			int mx = (int)(cp.X + r * 0.7 * Math.Sin(radMin));
 			int my = (int)(cp.Y - r * 0.7 * Math.Cos(radMin));
 			g.DrawLine(penM, cp.X, cp.Y, mx, my);
