@@ -7,29 +7,29 @@ Public Class Counter
     ''' long, higher beep and shows a message.
     ''' </summary>
     Public Sub Count()
-        Dim elapsed As DateTime
-        Dim tmpTick As DateTime
-        Dim startTick As Long
+        Dim dtEnd As DateTime
+        Dim dtNextBeep As DateTime
+        Dim nowTicks As Long
 
-        tmpTick = DateTime.Now
-        elapsed = tmpTick.AddSeconds(10)
-        tmpTick = tmpTick.AddSeconds(1)
+        dtNextBeep = DateTime.Now
+        dtEnd = dtNextBeep.AddSeconds(10)
+        dtNextBeep = dtNextBeep.AddSeconds(1)
 
         While True
 
-            startTick = DateTime.Now.Ticks
-            If elapsed.Ticks < startTick Then
+            nowTicks = DateTime.Now.Ticks
+            If dtEnd.Ticks < nowTicks Then
                 Exit While
             End If
 
-            If tmpTick.Ticks < startTick Then
+            If dtNextBeep.Ticks < nowTicks Then
 
                 'Beep音をならす
                 Win32.Beep(440, 100)
 
                 ' Stepping from the previous mark, not from now, keeps beeps on the one-second
                 ' grid.
-                tmpTick = tmpTick.AddSeconds(1)
+                dtNextBeep = dtNextBeep.AddSeconds(1)
 
             End If
 

@@ -24,27 +24,27 @@ namespace WrldClckCS
 		{
 			DateTime	dtStart;
 			DateTime	dtEnd;
-			DateTime	dtCurrent;
+			DateTime	dtNextBeep;
 			
 			dtStart = DateTime.Now;
 			dtEnd = dtStart.AddSeconds(10);
 			// First beep is due one second after start. Advancing this value keeps the beeps on
 			// whole-second marks.
-			dtCurrent = dtStart.AddSeconds(1);
+			dtNextBeep = dtStart.AddSeconds(1);
 			
 			while(true)
 			{
-				long	decTicks = DateTime.Now.Ticks;
+				long	nowTicks = DateTime.Now.Ticks;
 				
 				// The end is tested before the beep, so at ten seconds only the long end tone
 				// plays.
-				if (dtEnd.Ticks < decTicks)
+				if (dtEnd.Ticks < nowTicks)
 					break;
 
-				if(dtCurrent.Ticks < decTicks)
+				if(dtNextBeep.Ticks < nowTicks)
 				{
 					Win32.Beep(440, 100);
-					dtCurrent = dtCurrent.AddSeconds(1);
+					dtNextBeep = dtNextBeep.AddSeconds(1);
 				}
 			}
 			
