@@ -45,10 +45,7 @@ End Class
     ''' Returns the vertex count after adding, e.g. 3 after the third call.
     ''' </summary>
     Public Function AddPoint(ByVal x As Integer, ByVal y As Integer) As Integer
-        Dim tempPoint As Point
-        Dim pt As New Point(x, y)
-        tempPoint = pt
-        XYList.Add(tempPoint)
+        XYList.Add(New Point(x, y))
         Return XYList.Count
     End Function 'AddPoint
     Public Function GetPoints() As Integer
@@ -91,33 +88,31 @@ End Class
     Public Sub CalcArea()
         Dim ev As CalculatedEventArgs
         Dim enumerator As IEnumerator
-        Dim m_xmax As Integer, m_ymax As Integer, m_xmin As Integer, m_ymin As Integer
-        Dim vcount As Integer
+        Dim xmax As Integer, ymax As Integer, xmin As Integer, ymin As Integer
 
         Dim dt As DateTime = DateTime.Now
 
         ' With no vertices these starting values survive, the loops below run zero times and the
         ' area is 0.
-        m_xmin = System.Int32.MaxValue
-        m_ymin = System.Int32.MaxValue
-        m_xmax = 0
-        m_ymax = 0
-        vcount = XYList.Count
+        xmin = System.Int32.MaxValue
+        ymin = System.Int32.MaxValue
+        xmax = 0
+        ymax = 0
         enumerator = XYList.GetEnumerator
         Do While enumerator.MoveNext
             Dim pt As Point = enumerator.Current
-            If pt.X > m_xmax Then m_xmax = pt.X
-            If pt.X < m_xmin Then m_xmin = pt.X
-            If pt.Y > m_ymax Then m_ymax = pt.Y
-            If pt.Y < m_ymin Then m_ymin = pt.Y
+            If pt.X > xmax Then xmax = pt.X
+            If pt.X < xmin Then xmin = pt.X
+            If pt.Y > ymax Then ymax = pt.Y
+            If pt.Y < ymin Then ymin = pt.Y
         Loop
 
         theArea = 0
         ' Tests every integer point in the bounding box, bounds included. A box from (10,10) to
         ' (110,60) tests 101 × 51 = 5151 points, each against every edge, so the time grows with
         ' box area times vertex count.
-        For xc As Integer = m_xmin To m_xmax
-            For yc As Integer = m_ymin To m_ymax
+        For xc As Integer = xmin To xmax
+            For yc As Integer = ymin To ymax
                 If IsInside(xc, yc) Then
                     theArea = theArea + 1
                 End If
@@ -217,17 +212,17 @@ End Class
                 Continue For
             End If
             ' 点yc を左から端まで移動させた時の交点の x 座標を求める
-            Dim nxn As Integer
+            Dim xpos As Integer
             ' "/" gives a Double that is rounded to Integer on assignment, halves to even. Edge
             ' (0,0)-(10,4) at yc = 1 gives 2.5 + 0, stored as 2.
-            nxn = (((xend - xstart) * (yc - ystart)) / (yend - ystart)) + xstart
+            xpos = (((xend - xstart) * (yc - ystart)) / (yend - ystart)) + xstart
             ' 交点と xc の位置関係を調べる
-            If nxn = xc Then
+            If xpos = xc Then
                 ' A crossing exactly at xc puts the point on the boundary, and it is reported
                 ' outside at once.
                 Return False
             Else
-                If nxn < xc Then
+                If xpos < xc Then
                     count = count + 1
                 End If
             End If

@@ -25,19 +25,18 @@ Partial Public Class frmArea
     ''' </summary>
     Public Sub DispAreas()
         Dim enumerator As IEnumerator
-        Dim index As Integer, lastindex As Integer
+        Dim index As Integer
         Dim str As String
 
-        Dim theformA As frmMain
+        Dim mainForm As frmMain
         ' The owner must be a frmMain.
-        theformA = CType(Me.Owner, frmMain)
-        If theformA.theAreas.Count < 1 Then
+        mainForm = CType(Me.Owner, frmMain)
+        If mainForm.theAreas.Count < 1 Then
             Exit Sub
         End If
 
-        enumerator = theformA.theAreas.GetEnumerator
+        enumerator = mainForm.theAreas.GetEnumerator
         index = -1
-        lastindex = lstBoxAreas.Items.Count - 1
         lstBoxAreas.Items.Clear()
         Do While enumerator.MoveNext
             index = index + 1

@@ -30,7 +30,7 @@ Partial Public Class frmMain
     Private RubberPoint As Point
     Private CurFileName As String
     Const FileFilter As String = "vbsデータファイル(*.vbd)|*.vbd|すべて(*.*)|*.*"
-    Const DefaultExtion As String = "vbd"
+    Const DefaultExtension As String = "vbd"
 
     Private AreaForm As frmArea = Nothing
 
@@ -85,9 +85,6 @@ Partial Public Class frmMain
         If MouseStatus = 0 Then
             Exit Sub
         End If
-        Dim newRubberPoint As Point
-        Dim pt As New Point(e.X, e.Y)
-        newRubberPoint = pt
         Dim g As Graphics
         g = pictBox.CreateGraphics
 
@@ -96,7 +93,7 @@ Partial Public Class frmMain
         g.DrawLine(backPen, StartPoint, RubberPoint)
 
         ' Draw the new line.
-        RubberPoint = newRubberPoint
+        RubberPoint = New Point(e.X, e.Y)
         Dim rubberPen As New Pen(Color.White, 1)
         g.DrawLine(rubberPen, StartPoint, RubberPoint)
         rubberPen.Dispose()
@@ -135,7 +132,7 @@ Partial Public Class frmMain
         ' Display the Save As dialog.
         saveFileDlg.Filter = FileFilter
         ' DefaultExt is appended when the typed name has no extension.
-        saveFileDlg.DefaultExt = DefaultExtion
+        saveFileDlg.DefaultExt = DefaultExtension
 
         If saveFileDlg.ShowDialog(Me) = DialogResult.OK Then
             ' Create a list of points.
@@ -196,7 +193,7 @@ Partial Public Class frmMain
     ' Load shapes saved by Save As and count each on its own thread.
     Private Sub mnuFileOpen_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         openFileDlg.Filter = FileFilter
-        openFileDlg.DefaultExt = DefaultExtion
+        openFileDlg.DefaultExt = DefaultExtension
 
         If openFileDlg.ShowDialog(Me) = DialogResult.OK Then
             InitDraw()
