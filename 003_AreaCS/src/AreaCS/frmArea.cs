@@ -84,14 +84,12 @@ namespace AreaCS
 		/// </summary>
 		public void DispAreas(){
 			// Only works when the owner is a frmMain; any other owner makes the cast throw.
-			frmMain parent = (frmMain)this.Owner;
-			if ( parent.theAreas.Count <1 )
+			frmMain mainForm = (frmMain)this.Owner;
+			if ( mainForm.theAreas.Count <1 )
 				return;
-			IEnumerator	itor = parent.theAreas.GetEnumerator();
+			IEnumerator	itor = mainForm.theAreas.GetEnumerator();
 			Area theArea;
 			int i = -1;
-			// fromtop is read before the list is cleared and is not used afterwards.
-			int fromtop = lstBoxAreas.Items.Count - 1;
 			lstBoxAreas.Items.Clear();
 			while ( itor.MoveNext()){
 				i++;

@@ -15,7 +15,7 @@ namespace AreaCS
 	public partial class frmMain : System.Windows.Forms.Form
 	{
 		private const string FileFilter= "csデータファイル(*.csd)|*.csd|すべて(*.*)|*.*";
-		private const string DefaultExtion = "csd";
+		private const string DefaultExtension = "csd";
 		private System.Windows.Forms.MainMenu mainMenu1;
 		private System.Windows.Forms.MenuItem mnuFile;
 		private System.Windows.Forms.MenuItem mnuFileExit;
@@ -304,7 +304,7 @@ namespace AreaCS
 		private void mnuFileOpen_Click(object sender, System.EventArgs e)
 		{
 			openFileDlg.Filter = FileFilter;
-			openFileDlg.DefaultExt = DefaultExtion;
+			openFileDlg.DefaultExt = DefaultExtension;
 			DialogResult result = openFileDlg.ShowDialog(this);
 			if ( result == DialogResult.OK ){
 				// Drawing is cleared before the file is read, so a load that fails still leaves an
@@ -316,8 +316,7 @@ namespace AreaCS
 				BinaryFormatter bf = new BinaryFormatter();
 				bf.Binder = new AreaFileBinder();
 				try {
-					Object obj = bf.Deserialize(strm);
-					aList = (ArrayList)obj;
+					aList = (ArrayList)bf.Deserialize(strm);
 				}
 				catch (Exception ex) {
 					// A damaged or foreign file is reported, and its stream closed.
@@ -335,10 +334,10 @@ namespace AreaCS
 					CurrentArea = new Area();
 					CurrentArea.CalcComplete += new EventHandler(CurrentArea_CalcComplete);
 					ArrayList bList = (ArrayList)itor.Current;
-					IEnumerator inror = bList.GetEnumerator();
+					IEnumerator pointItor = bList.GetEnumerator();
 					Point p;
-					while(inror.MoveNext()){
-						p = (Point)inror.Current;
+					while(pointItor.MoveNext()){
+						p = (Point)pointItor.Current;
 						CurrentArea.AddPoint(p.X,p.Y );
 					}
 					theAreas.Add(CurrentArea);
@@ -360,7 +359,7 @@ namespace AreaCS
 		private void mnuFileSaveAs_Click(object sender, System.EventArgs e)
 		{
 			saveFileDlg.Filter = FileFilter;
-			saveFileDlg.DefaultExt = DefaultExtion;
+			saveFileDlg.DefaultExt = DefaultExtension;
 			DialogResult result = saveFileDlg.ShowDialog(this);
 			if ( result == DialogResult.OK ){
 				IEnumerator itor = theAreas.GetEnumerator();

@@ -71,8 +71,7 @@ namespace AreasCS{
 		// 多角形のコーナーに関する情報を受け取るメソッド
 		// 現在の多角形の頂点数を返します。
 		public int AddPoint(int x, int y){
-			Point	currXY = new Point(x,y);  
-			XYList.Add (currXY);
+			XYList.Add (new Point(x,y));
 			return XYList.Count;
 		}
 
@@ -91,8 +90,7 @@ namespace AreasCS{
 		/// order DrawPolygon needs.
 		/// </summary>
 		private Point[] ToArray(){
-			int t = XYList.Count;
-			Point[] points = new Point[t];
+			Point[] points = new Point[XYList.Count];
 			IEnumerator itor = XYList.GetEnumerator();
 			int i=0;
 			while(itor.MoveNext()){
@@ -124,8 +122,6 @@ namespace AreasCS{
 			int x1, x2,y1,y2;
 			x1 = y1 = int.MaxValue;
 			x2 = y2 = 0;
-			int boxArea;
-			int points = XYList.Count;
 			IEnumerator itor = XYList.GetEnumerator();
 			Point item;
 			while(itor.MoveNext()){
@@ -167,7 +163,7 @@ namespace AreasCS{
 		// ( xc, yc ) がこの多角形の内部の点なら真
 		private bool IsInside(int xc, int yc){ 
 			Point[] pnt;
-			int itr = 0, pc, i2; 
+			int count = 0, pc; 
 			int x1, x2, y1, y2; 
 			int xpos; 
 			pc = XYList.Count;
@@ -234,11 +230,11 @@ namespace AreasCS{
 				if (xpos == xc) 
 					return false; //｛この行は外部の座標です｝ 
 				if (xpos < xc)
-					itr++;
+					count++;
 			} 
 
 			// An odd number of crossings to the left of the point means it is inside.
-			if ((itr % 2) == 0){ 
+			if ((count % 2) == 0){ 
 				return false; //’｛この行は外部の座標です｝ 
 			} 
 			else { 
